@@ -174,7 +174,7 @@ Public Class frmDokument
         ' FormDataChanged afterwards.
         AddChanges(Me)
         Get_Data(Aktuelles_Dokument)
-        If Dokument.iDokType.Value = 6 Then
+        If cboxDokumenttyp.SelectedValue = 6 Then
             txtHyperlink.Text = txtOriginalFilename_incl_path.Text
         End If
         If Neuer_Datensatz Then
