@@ -9,6 +9,7 @@ mono stubs/SqlServer/bin/Debug/net48/SqlServerStandIn.exe "$PORT" "$WORK/test.db
 SERVER=$!
 trap 'kill $SERVER 2>/dev/null; rm -rf "$WORK"' EXIT
 for i in $(seq 1 100); do grep -q listening "$WORK/server.log" && break; sleep 0.2; done
+export TMPDIR="$WORK"
 export TALBERIX_CONNECTION="Data Source=127.0.0.1,$PORT;Initial Catalog=TalbeRix;User ID=sa;Password=standin"
 RUNNER=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')nunit.consolerunner/3.22.0/tools/nunit3-console.exe
 STATUS=0
