@@ -25,7 +25,7 @@ Public Class GridSettingsTests
     <Test>
     Public Sub J13_Settings_give_captions_widths_order_and_the_Aktiv_filter_in_all_three_variants()
         Dim Spalten As New Tabellenspalte
-        Spalten.ColWith = New MySpaltenTitel().GetHashCode() * 0
+        Dim Einstellungen As New MySpaltenTitel ' loads the stored settings into Globals.spaltendaten
         If TalbeRix.Globals.spaltendaten.Select("Tabelle = 'Testliste'").Length = 0 Then
             AddSetting("Nr", "Nummer", 50, 3)
             AddSetting("Name", "Name", 120, 1)
