@@ -24,15 +24,15 @@ Namespace QUAVAREL.VV.DB
         End Property
 
         Public Function Insert() As Boolean Implements ICommonDBAccess.Insert
-            Return Execute_Procedure("Insert", Nothing, Get_Parameters(False))
+            Return Execute_Procedure(Get_Procedure("Insert"), Nothing, Get_Parameters(False))
         End Function
 
         Public Function Update() As Boolean Implements ICommonDBAccess.Update
-            Return Execute_Procedure("Update", Nothing, Get_Parameters(False))
+            Return Execute_Procedure(Get_Procedure("Update"), Nothing, Get_Parameters(False))
         End Function
 
         Public Function Delete() As Boolean Implements ICommonDBAccess.Delete
-            Return Execute_Procedure("Delete", Nothing, Get_Parameters(True))
+            Return Execute_Procedure(Get_Procedure("Delete"), Nothing, Get_Parameters(True))
         End Function
 
         ''' <summary>
@@ -41,7 +41,7 @@ Namespace QUAVAREL.VV.DB
         ''' </summary>
         Public Function SelectOne() As DataTable Implements ICommonDBAccess.SelectOne
             Dim dtToReturn As New DataTable(Get_Tablename())
-            Execute_Procedure("SelectOne", dtToReturn, Get_Parameters(True))
+            Execute_Procedure(Get_Procedure("SelectOne"), dtToReturn, Get_Parameters(True))
             If dtToReturn.Rows.Count > 0 Then
                 For Each piProperty As PropertyInfo In Get_Properties()
                     Dim sColumn As String = Get_Columnname(piProperty)
@@ -60,7 +60,7 @@ Namespace QUAVAREL.VV.DB
 
         Public Function SelectAll() As DataTable Implements ICommonDBAccess.SelectAll
             Dim dtToReturn As New DataTable(Get_Tablename())
-            Execute_Procedure("SelectAll", dtToReturn)
+            Execute_Procedure(Get_Procedure("SelectAll"), dtToReturn)
             Return dtToReturn
         End Function
 
@@ -69,20 +69,16 @@ Namespace QUAVAREL.VV.DB
         End Sub
 
         ''' <summary>
-        ''' Calls pr_&lt;Table&gt;_&lt;sAction&gt;, or sAction itself when it starts with "pr_", on the
-        ''' provider's connection, opening it only when it is closed and then closing it again.
-        ''' Fills dtResult when one is given. True when @iErrorCode comes back as AllOk.
+        ''' Calls the stored procedure sProcedure on the provider's connection, opening it only when it
+        ''' is closed and then closing it again. Fills dtResult when one is given. True when
+        ''' @iErrorCode comes back as AllOk.
         ''' </summary>
-        Protected Function Execute_Procedure(ByVal sAction As String, ByVal dtResult As DataTable, ByVal ParamArray prmParameters() As SqlParameter) As Boolean
+        Protected Function Execute_Procedure(ByVal sProcedure As String, ByVal dtResult As DataTable, ByVal ParamArray prmParameters() As SqlParameter) As Boolean
             Dim cmdToExecute As New SqlCommand
             Dim scoConnection As SqlConnection = m_cpMainConnectionProvider.scoDBConnection
             Dim bOpened As Boolean = False
 
-            If sAction.StartsWith("pr_") Then
-                cmdToExecute.CommandText = sAction
-            Else
-                cmdToExecute.CommandText = "pr_" & Get_Tablename() & "_" & sAction
-            End If
+            cmdToExecute.CommandText = sProcedure
             cmdToExecute.CommandType = CommandType.StoredProcedure
             cmdToExecute.Connection = scoConnection
             cmdToExecute.Parameters.AddRange(prmParameters)
@@ -121,6 +117,13 @@ Namespace QUAVAREL.VV.DB
 
         Private Function Get_Tablename() As String
             Return Get_Tableclass().Name.Substring(3)
+        End Function
+
+        ''' <summary>
+        ''' The procedure of one action on this class's table: pr_&lt;Table&gt;_&lt;sAction&gt;.
+        ''' </summary>
+        Private Function Get_Procedure(ByVal sAction As String) As String
+            Return "pr_" & Get_Tablename() & "_" & sAction
         End Function
 
         ''' <summary>
