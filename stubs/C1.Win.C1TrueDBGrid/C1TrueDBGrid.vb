@@ -46,8 +46,6 @@ Namespace C1.Win.C1TrueDBGrid
             AddHandler m_grid.DoubleClick, Sub(s, e) OnDoubleClick(e)
             AddHandler m_grid.MouseDown, Sub(s, e) OnMouseDown(New MouseEventArgs(e.Button, e.Clicks, e.X + m_grid.Left, e.Y + m_grid.Top, e.Delta))
             AddHandler m_grid.DragEnter, Sub(s, e) OnDragEnter(e)
-            AddHandler m_grid.DragOver, Sub(s, e) OnDragOver(e)
-            AddHandler m_grid.DragLeave, Sub(s, e) OnDragLeave(e)
             AddHandler m_grid.DragDrop, Sub(s, e) OnDragDrop(e)
 
             AddHandler m_grid.CellFormatting, AddressOf GridCellFormatting

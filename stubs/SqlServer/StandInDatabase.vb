@@ -209,10 +209,10 @@ Public Class StandInDatabase
                 Return GetTalbeRix(p)
             Case "pr_dokumentablageort_selectall_bottomtable", "pr_dokumentablageort_selectall_bottomtable2"
                 Dim t = NeedTable("LC_DokumentAblageort")
-                Dim values As New List(Of Object) From {NumberFromText(p, "keyvalue")}
+                Dim values As New List(Of Object) From {IntValue(p, "keyvalue")}
                 Dim where As String = " WHERE " & Quote(NeedColumn(t, "DokumentNr").Name) & " = @p0"
                 If name.EndsWith("2") Then
-                    values.Add(NumberFromText(p, "keyvalue2"))
+                    values.Add(IntValue(p, "keyvalue2"))
                     where &= " AND " & Quote(NeedColumn(t, "DokumentablagetypNr").Name) & " = @p1"
                 End If
                 Return Selected(SelectRows(t, where, values, Nothing))
@@ -295,7 +295,7 @@ Public Class StandInDatabase
         Dim sql As String = "SELECT " & String.Join(", ", exprs) & " FROM " & Quote(t.Name) &
                             " WHERE " & Quote(NeedColumn(t, "KeyValue").Name) & " = @p0 AND " & Quote(NeedColumn(t, "DokType").Name) & " = @p1" &
                             " ORDER BY " & Quote(t.Key.Name)
-        Return Selected(Query(sql, New List(Of Object) From {NumberFromText(p, "keyvalue"), IntValue(p, "doktype")}, cols))
+        Return Selected(Query(sql, New List(Of Object) From {IntValue(p, "keyvalue"), IntValue(p, "doktype")}, cols))
     End Function
 
     Private Function Insert(t As TableDef, params As List(Of ProcParam), procName As String) As ProcResult
@@ -458,15 +458,11 @@ Public Class StandInDatabase
         Return Convert.ToString(v, CultureInfo.InvariantCulture)
     End Function
 
+    ''' <summary>An int parameter; a number sent as text (Str() gives " 42") is trimmed and read.</summary>
     Private Shared Function IntValue(p As Dictionary(Of String, Object), name As String) As Object
         Dim v As Object = Nothing
         If Not p.TryGetValue(name, v) OrElse v Is Nothing OrElse IsDBNull(v) Then Return DBNull.Value
         Return ToDb(v, New ColumnDef("@" & name, ColKind.Int, 0))
-    End Function
-
-    ''' <summary>A number sent as text (Str() gives " 42"): trimmed, then read as an int.</summary>
-    Private Shared Function NumberFromText(p As Dictionary(Of String, Object), name As String) As Object
-        Return IntValue(p, name)
     End Function
 
     ''' <summary>A value as it is stored in SQLite for a column of that kind.</summary>
@@ -479,14 +475,7 @@ Public Class StandInDatabase
                     If TypeOf value Is Boolean Then Return If(CBool(value), 1, 0)
                     Return Convert.ToInt32(value, CultureInfo.InvariantCulture)
                 Case ColKind.Bit
-                    Dim b As Boolean
-                    If TypeOf value Is String Then
-                        Dim s As String = CStr(value).Trim()
-                        b = Not (s = "0" OrElse s.Equals("false", StringComparison.OrdinalIgnoreCase))
-                    Else
-                        b = Convert.ToBoolean(value, CultureInfo.InvariantCulture)
-                    End If
-                    Return If(b, 1, 0)
+                    Return If(ToBoolean(value), 1, 0)
                 Case ColKind.Dat
                     Dim d As DateTime
                     If TypeOf value Is DateTime Then
@@ -519,6 +508,15 @@ Public Class StandInDatabase
         End Try
     End Function
 
+    ''' <summary>A bit value; the texts "0" and "false" are False.</summary>
+    Private Shared Function ToBoolean(value As Object) As Boolean
+        If TypeOf value Is String Then
+            Dim s As String = CStr(value).Trim()
+            Return Not (s = "0" OrElse s.Equals("false", StringComparison.OrdinalIgnoreCase))
+        End If
+        Return Convert.ToBoolean(value, CultureInfo.InvariantCulture)
+    End Function
+
     ''' <summary>A value read from SQLite as the .NET type of its column's kind.</summary>
     Private Shared Function FromDb(value As Object, c As ColumnDef) As Object
         If value Is Nothing OrElse IsDBNull(value) Then Return DBNull.Value
@@ -526,11 +524,7 @@ Public Class StandInDatabase
             Case ColKind.Int
                 Return Convert.ToInt32(value, CultureInfo.InvariantCulture)
             Case ColKind.Bit
-                If TypeOf value Is String Then
-                    Dim s As String = CStr(value).Trim()
-                    Return Not (s = "0" OrElse s.Equals("false", StringComparison.OrdinalIgnoreCase))
-                End If
-                Return Convert.ToBoolean(value, CultureInfo.InvariantCulture)
+                Return ToBoolean(value)
             Case ColKind.Dat
                 If TypeOf value Is DateTime Then Return DateTime.SpecifyKind(CDate(value), DateTimeKind.Unspecified)
                 Return DateTime.Parse(Convert.ToString(value, CultureInfo.InvariantCulture), CultureInfo.InvariantCulture)
