@@ -80,8 +80,7 @@ Public Class ControlTests
                                 Field(Of TextBox)(frm, "txtFilename").Text = sFile
                                 Field(Of TextBox)(frm, "txtOriginalFilename_incl_path").Text = sFile
                                 Field(Of TextBox)(frm, "txtDateiname").Text = IO.Path.GetFileName(sFile)
-                                Item(frm, "TSBtnSave").PerformClick()
-                                Item(frm, "TSBtnQuit").PerformClick()
+                                SaveAndQuit(frm)
                             End Sub)
 
         Item(ctl, "ToolStripButton1").PerformClick()
@@ -108,8 +107,7 @@ Public Class ControlTests
         DialogSteps.Enqueue(Sub(frm)
                                 sLoaded = Field(Of TextBox)(frm, "txtBezeichnung").Text
                                 Field(Of TextBox)(frm, "txtBezeichnung").Text = "Geändert"
-                                Item(frm, "TSBtnSave").PerformClick()
-                                Item(frm, "TSBtnQuit").PerformClick()
+                                SaveAndQuit(frm)
                             End Sub)
 
         Item(ctl, "DokumentInformationenBearbeitenToolStripMenuItem").PerformClick()
@@ -171,8 +169,7 @@ Public Class ControlTests
         For Each sFile As String In sFiles
             DialogSteps.Enqueue(Sub(frm)
                                     lstPrefilled.Add(Field(Of TextBox)(frm, "txtBezeichnung").Text)
-                                    Item(frm, "TSBtnSave").PerformClick()
-                                    Item(frm, "TSBtnQuit").PerformClick()
+                                    SaveAndQuit(frm)
                                 End Sub)
         Next
 
@@ -196,8 +193,7 @@ Public Class ControlTests
         DialogSteps.Enqueue(Sub(frm)
                                 bLinkPanel = Field(Of Panel)(frm, "pnlHyperlink").Visible And Not Field(Of Panel)(frm, "pnlDokument").Visible
                                 Field(Of TextBox)(frm, "txtBezeichnung").Text = "Webseite"
-                                Item(frm, "TSBtnSave").PerformClick()
-                                Item(frm, "TSBtnQuit").PerformClick()
+                                SaveAndQuit(frm)
                             End Sub)
 
         Drop(Grid(ctl), New DataObject("System.String", sLink))

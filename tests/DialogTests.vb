@@ -106,8 +106,7 @@ Public Class DialogTests
 
         Assert.That(Field(Of TextBox)(frm, "txtHyperlink").Text, [Is].EqualTo(sLink))
         Field(Of TextBox)(frm, "txtBeschreibung").Text = "neue Beschreibung"
-        Item(frm, "TSBtnSave").PerformClick()
-        Item(frm, "TSBtnQuit").PerformClick()
+        SaveAndQuit(frm)
 
         Dokument = LoadDocument(n)
         Assert.That(Dokument.sBeschreibung.Value, [Is].EqualTo("neue Beschreibung"))

@@ -160,6 +160,14 @@ Public MustInherit Class TestBase
         Return Grid(ctlParent).ContextMenuStrip.Items(sName)
     End Function
 
+    ''' <summary>
+    ''' The dialog's save button, then its quit button.
+    ''' </summary>
+    Protected Shared Sub SaveAndQuit(ByVal frm As frmDokument)
+        Item(frm, "TSBtnSave").PerformClick()
+        Item(frm, "TSBtnQuit").PerformClick()
+    End Sub
+
     Protected Shared Function Field(Of T As Control)(ByVal ctlParent As Control, ByVal sName As String) As T
         Return CType(ctlParent.Controls.Find(sName, True)(0), T)
     End Function
