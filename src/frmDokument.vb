@@ -171,11 +171,12 @@ Public Class frmDokument
         cboxDokumenttyp.DisplayMember = "Bezeichnung"
         cboxDokumenttyp.ValueMember = "Dokumenttypnr"
         ' Handlers are attached before Get_Data, so loading fires them; Get_Data resets
-        ' FormDataChanged afterwards.
+        ' FormDataChanged afterwards, and so does showing the stored link.
         AddChanges(Me)
         Get_Data(Aktuelles_Dokument)
         If cboxDokumenttyp.SelectedValue = 6 Then
             txtHyperlink.Text = txtOriginalFilename_incl_path.Text
+            FormDataChanged = False
         End If
         If Neuer_Datensatz Then
             ' Moved onto Dokument so FormClosing sees the new-record flag.

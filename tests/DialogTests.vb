@@ -94,7 +94,7 @@ Public Class DialogTests
     End Sub
 
     <Test>
-    Public Sub Editing_a_hyperlink_document_shows_its_link_and_saving_keeps_it()
+    Public Sub Editing_a_hyperlink_document_shows_its_link_saving_keeps_it_and_unchanged_it_closes_without_a_question()
         Dim P As Integer = NewProduktNr()
         Dim sLink As String = "http://example.org/link/" & P
         Dim n As Integer = AddDocument(P, 1, "Link", sLink)
@@ -105,6 +105,11 @@ Public Class DialogTests
         Dim frm As frmDokument = Open(New frmDokument(n, 1, P, False, False))
 
         Assert.That(Field(Of TextBox)(frm, "txtHyperlink").Text, [Is].EqualTo(sLink))
+        Item(frm, "TSBtnQuit").PerformClick()
+        Assert.That(frm.Visible, [Is].False)
+        Assert.That(Questions, [Is].Empty)
+
+        frm = Open(New frmDokument(n, 1, P, False, False))
         Field(Of TextBox)(frm, "txtBeschreibung").Text = "neue Beschreibung"
         SaveAndQuit(frm)
 
@@ -112,5 +117,13 @@ Public Class DialogTests
         Assert.That(Dokument.sBeschreibung.Value, [Is].EqualTo("neue Beschreibung"))
         Assert.That(Dokument.sFilename.Value, [Is].EqualTo(sLink))
         Assert.That(Dokument.sOriginalFilename_incl_Path.Value, [Is].EqualTo(sLink))
+
+        frm = Open(New frmDokument(n, 1, P, False, False))
+        Answers.Enqueue(DialogResult.Yes)
+        Answers.Enqueue(DialogResult.Yes)
+        Item(frm, "TSBtnDelete").PerformClick()
+        Assert.That(frm.Visible, [Is].False)
+        Assert.That(LoadDocument(n).bAktiv.Value, [Is].False)
+        Assert.That(Questions, [Is].EqualTo({"Das Dokument wirklich löschen?"}))
     End Sub
 End Class
