@@ -205,8 +205,9 @@ Public Class Dokumente
             C1Dokumente.Enabled = True
 
 
-        Catch
-
+        Catch ex As Exception
+            C1Dokumente.Enabled = True
+            MsgBox(ex.Message)
         End Try
 
     End Sub
@@ -359,7 +360,7 @@ Public Class Dokumente
 
 
         ' This overload always loads documents of type 1, whatever the Doktype property holds.
-        dtDokumente = Dokument.Get_Dokumente(ProduktNr, 1)
+        dtDokumente = Dokument.Get_Dokumente(Vertragselementnr, 1)
 
         c1data.DataSource = dtDokumente
         c1data.DataMember = dtDokumente.TableName
@@ -510,7 +511,7 @@ Public Class Dokumente
 
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             e.Effect = DragDropEffects.All
-        ElseIf e.Data.GetData("System.String").ToString.StartsWith("http") Then
+        ElseIf Convert.ToString(e.Data.GetData("System.String")).StartsWith("http") Then
 
             e.Effect = DragDropEffects.Link
         Else

@@ -56,10 +56,9 @@ Public Class frmDokument
                     Check_Changes = True
                     Exit Function
 
-                ' Returns True even when Save_data stops early at the missing-file check.
+                ' Returns False when Save_data stops at the missing-file check, so the form stays.
                 Case MsgBoxResult.Yes
-                    Save_data()
-                    Check_Changes = True
+                    Check_Changes = Save_data()
             End Select
         Else
             Check_Changes = True
@@ -155,7 +154,7 @@ Public Class frmDokument
         End If
 
         ' Any caller that disables or hides the save button also makes the form read-only.
-        If Not TSBtnSave.Enabled Or Not TSBtnSave.Visible Then
+        If Not TSBtnSave.Enabled Or Not TSBtnSave.Available Then
             FormReadonly = True
             TSBtnCopy.Enabled = False
             TSBtnNew.Enabled = False
@@ -204,9 +203,10 @@ Public Class frmDokument
     End Sub
 
     Private Sub TSBtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSBtnSave.Click
-        Save_data()
+        If Not Save_data() Then
+            Exit Sub
+        End If
         txtMutiert_am.Text = Dokument.daMutiert_am.ToString
-        ' Cleared even when Save_data stopped at the missing-file check.
         FormDataChanged = False
     End Sub
 
@@ -375,6 +375,7 @@ Public Class frmDokument
 
 #Region "Get_Data/Save_Data"
     Private Sub Get_Data(ByVal Dokumentnr As Integer)
+        Aktuelles_Dokument = Dokumentnr
         Try
 
             Dokument.Get_Dokumenttypen()
@@ -428,12 +429,12 @@ Public Class frmDokument
         FormDataChanged = False
     End Sub
 
-    Private Sub Save_data()
+    Private Function Save_data() As Boolean
         If Not ishyperlink Then
             If Not txtFilename.Text = "" And Not cboxDokumenttyp.Text = "Hyperlink" Then
                 If Not IO.File.Exists(txtFilename.Text) Then
                     MsgBox("Die gewählte Datei ist nicth vorhanden.", MsgBoxStyle.Exclamation)
-                    Exit Sub
+                    Return False
                 End If
             End If
         End If
@@ -469,8 +470,8 @@ Public Class frmDokument
             End If
             SaveFileName = txtDateiname.Text
         End If
-
-    End Sub
+        Return True
+    End Function
 #End Region
 
     Private Sub brnFileOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brnFileOpen.Click

@@ -26,6 +26,10 @@ Public Class ControlTests
         Assert.That(grd.Columns("Aktiv").ValueItems.Presentation, [Is].EqualTo(PresentationEnum.CheckBox))
         Assert.That(grd.Columns("DokIcon").ValueItems.Translate, [Is].True)
         Assert.That(ShownValues(grd, "DokIcon"), [Is].EqualTo({0, 1}))
+
+        ' A server that does not answer: the list says so and stays usable.
+        Assert.That(Grid(Host(P, 1, Unreachable)).Enabled, [Is].True)
+        Assert.That(Questions, [Is].Not.Empty)
     End Sub
 
     <Test>
@@ -158,6 +162,17 @@ Public Class ControlTests
         Item(ctl, "ToolStripButton3").PerformClick()
 
         Assert.That(IO.File.ReadAllBytes(IO.Path.Combine(TempPath, sName)), [Is].EqualTo(bContent))
+
+        ' The dialog's show button opens the record it holds, also after "new".
+        Dim frm As New frmDokument(n, 1, P, False, False)
+        frm.Show()
+        Item(frm, "TSBtnNew").PerformClick()
+        Field(Of TextBox)(frm, "txtFilename").Text = TempFile("quelle_neu" & P, {7, 8})
+        Field(Of TextBox)(frm, "txtDateiname").Text = "neu" & P & ".pdf"
+        Item(frm, "TSBtnSave").PerformClick()
+        Field(Of Button)(frm, "btnDokumentAnzeigen").PerformClick()
+        Assert.That(IO.File.ReadAllBytes(IO.Path.Combine(TempPath, "neu" & P & ".pdf")), [Is].EqualTo({7, 8}))
+        SaveAndQuit(frm)
     End Sub
 
     <Test>
@@ -205,6 +220,11 @@ Public Class ControlTests
         Assert.That(Dokument.sFilename.Value, [Is].EqualTo(sLink))
         Assert.That(Dokument.sOriginalFilename_incl_Path.Value, [Is].EqualTo(sLink))
         Assert.That(Dokument.sBezeichnung.Value, [Is].EqualTo("Webseite"))
+
+        ' Dragging something that is neither files nor text over the grid is refused.
+        Dim deEnter As New DragEventArgs(New DataObject(DataFormats.Bitmap, New Bitmap(1, 1)), 0, 10, 40, DragDropEffects.All, DragDropEffects.All)
+        GetType(Control).GetMethod("OnDragEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grid(ctl), New Object() {deEnter})
+        Assert.That(deEnter.Effect, [Is].EqualTo(DragDropEffects.None))
     End Sub
 
     <Test>

@@ -29,7 +29,10 @@ Public Class DataTests
         Assert.That(New DomainTable("Dokumentablageort", Str(n), 7).Tabledata.Tables(0).Rows(0)("Beschreibung"), [Is].EqualTo("Regal 3"))
         Assert.That(New DomainTable("Dokumentablageort", 0, Str(n), 7, "1").Tabledata.Tables(0).Rows.Count, [Is].EqualTo(1))
         Assert.That(New DomainTable("Dokumentablageort", 0, Str(n), 7, "2").Tabledata.Tables(0).Rows.Count, [Is].EqualTo(0))
-        Assert.That(New DomainTable("Dokumentablageort").Tabledata.Tables(0).Select("DokumentNr = " & n).Length, [Is].EqualTo(1))
+        Dim Alle As New DomainTable("Dokumentablageort")
+        Alle.Load_Data()
+        Assert.That(Alle.Tabledata.Tables(0).Select("DokumentNr = " & n).Length, [Is].EqualTo(1))
+        Assert.That(Function() New DomainTable("Dokumentablageort_fehlt"), Throws.InstanceOf(Of SqlClient.SqlException))
 
         Dim frmHost As New Form
         Dim grd As New C1TrueDBGrid With {.Dock = DockStyle.Fill}
@@ -51,6 +54,10 @@ Public Class DataTests
         Dim tblGremien As DataTable = New clsStammdaten().Get_Gremium(1, 2)
         Assert.That(tblGremien.Rows.Count, [Is].EqualTo(1))
         Assert.That(tblGremien.Rows(0)("Bezeichnung"), [Is].EqualTo("Geschäftsleitung"))
+        Assert.That(New clsDok().Get_Dokumenttypen().Rows.Count, [Is].EqualTo(6))
+
+        TalbeRix.Globals.sConnectionString = Unreachable
+        Assert.That(Sub() Call New clsStammdaten().Get_Gremium(1, 2), Throws.Exception)
     End Sub
 
     <Test>

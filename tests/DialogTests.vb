@@ -78,7 +78,7 @@ Public Class DialogTests
     End Sub
 
     <Test>
-    Public Sub Saving_with_a_missing_file_warns_and_writes_nothing()
+    Public Sub Saving_with_a_missing_file_warns_writes_nothing_and_keeps_the_changes_unsaved()
         Dim P As Integer = NewProduktNr()
         Dim n As Integer = AddDocument(P, 1, "Ohne Datei", "")
         Dim frm As frmDokument = Open(New frmDokument(n, 1, P, False, False))
@@ -90,7 +90,18 @@ Public Class DialogTests
 
         Assert.That(Questions, [Is].EqualTo({"Die gewählte Datei ist nicth vorhanden."}))
         Assert.That(LoadDocument(n).sBezeichnung.Value, [Is].EqualTo("Ohne Datei"))
+
+        ' Closing asks to save; Yes fails the same way and the form stays open, No closes it.
+        Answers.Enqueue(DialogResult.Yes)
+        Answers.Enqueue(DialogResult.OK)
         Item(frm, "TSBtnQuit").PerformClick()
+        Assert.That(frm.Visible, [Is].True)
+        Answers.Enqueue(DialogResult.No)
+        Item(frm, "TSBtnQuit").PerformClick()
+        Assert.That(frm.Visible, [Is].False)
+        Assert.That(Questions, [Is].EqualTo({"Die gewählte Datei ist nicth vorhanden.", "Möchten Sie die Änderungen speichern?",
+                                             "Die gewählte Datei ist nicth vorhanden.", "Möchten Sie die Änderungen speichern?"}))
+        Assert.That(LoadDocument(n).sBezeichnung.Value, [Is].EqualTo("Ohne Datei"))
     End Sub
 
     <Test>

@@ -23,6 +23,10 @@ End Class
 ''' </summary>
 Public MustInherit Class TestBase
     Public Shared ReadOnly ConnectionString As String = Environment.GetEnvironmentVariable("TALBERIX_CONNECTION")
+    ''' <summary>
+    ''' A server that does not answer; each test's end points the library back at the stand-in.
+    ''' </summary>
+    Protected Const Unreachable As String = "Data Source=127.0.0.1,1;Initial Catalog=TalbeRix;User ID=sa;Password=standin;Connect Timeout=2"
     Public Shared ReadOnly TempPath As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "talberix-tests-" & Process.GetCurrentProcess().Id)).FullName
     Private Shared NextProdukt As Integer = 1000
 
@@ -52,6 +56,8 @@ Public MustInherit Class TestBase
         For Each frmHost As Form In Hosts
             frmHost.Close()
         Next
+        TalbeRix.Globals.conn.sConnectionString = ConnectionString
+        TalbeRix.Globals.sConnectionString = ConnectionString
         Assert.That(StepErrors, [Is].Empty)
         Assert.That(DialogSteps, Has.Count.EqualTo(0), "dialog steps left")
     End Sub
@@ -121,10 +127,10 @@ Public MustInherit Class TestBase
     ''' <summary>
     ''' The control in a shown window, set up as a host program sets it up.
     ''' </summary>
-    Protected Function Host(ByVal ProduktNr As Integer, Optional ByVal Doktype As Integer = 1) As Dokumente
+    Protected Function Host(ByVal ProduktNr As Integer, Optional ByVal Doktype As Integer = 1, Optional ByVal sConnectionString As String = Nothing) As Dokumente
         Dim frmHost As New Form With {.Size = New Size(800, 400)}
         Dim ctlDokumente As New Dokumente With {.Dock = DockStyle.Fill}
-        ctlDokumente.ConnectionString = ConnectionString
+        ctlDokumente.ConnectionString = If(sConnectionString, ConnectionString)
         ctlDokumente.Mitarbeiternr = 7
         ctlDokumente.TempFilePath = TempPath
         ctlDokumente.Doktype = Doktype

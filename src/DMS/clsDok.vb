@@ -144,6 +144,7 @@ Namespace DMS
         Public Function Get_Dokumenttypen() As DataTable
             Dokumenttyp.cpMainConnectionProvider = conn
             Dokumenttypdaten = Stammdaten.Get_Stammdaten("lc_Dokumenttyp", "Bezeichnung")
+            Return Dokumenttypdaten
 
 
         End Function

@@ -186,11 +186,12 @@ Public Class StandInDatabase
         Dim name As String = procName.Replace("[", "").Replace("]", "").Trim()
         If name.StartsWith("dbo.", StringComparison.OrdinalIgnoreCase) Then name = name.Substring(4)
 
-        ' Parameters by name, lower case, without "@"; the first of duplicate names counts.
+        ' Parameters by name, lower case, without "@"; a name given twice is refused, as SQL Server does.
         Dim p As New Dictionary(Of String, Object)
         For Each prm In params
             Dim key As String = prm.Name.TrimStart("@"c).ToLowerInvariant()
-            If Not p.ContainsKey(key) Then p(key) = prm.Value
+            If p.ContainsKey(key) Then Throw New ProcException(8143, "Parameter '" & prm.Name & "' was supplied multiple times.")
+            p(key) = prm.Value
         Next
 
         Select Case name.ToLowerInvariant()

@@ -93,9 +93,10 @@ Namespace quavarel.vv.db
                     Get_Gremium = dataset.Tables(0)
 
                 Catch excArgument As ArgumentException
-
+                    Throw
 
                 Catch ex As Exception
+                    Throw
 
                 Finally
                     connection.Close()

@@ -128,7 +128,7 @@ Public Class DomainTable
     End Sub
     Sub New(ByVal tablename As String, ByVal Focus As Integer, ByVal keyvalue As String, ByVal mitarbeiternr As Integer, ByVal Key2 As String)
         Me.Tablename = tablename
-        Load_Data_2Key(tablename, keyvalue, mitarbeiternr, Key2)
+        Load_Data_2Key(tablename, keyvalue, mitarbeiternr, Key2, Focus)
 
     End Sub
 
@@ -145,14 +145,12 @@ Public Class DomainTable
         selectcommand.Parameters(0).Value = 0
         selectcommand.Parameters(1).Value = 0
         selectcommand.Parameters(2).Value = KeyValue
-        ' The value comes from Globals.Mitarbeiternr, not from the mitarbeiternr argument, and is
-        ' sent as VarChar.
-        selectcommand.Parameters(3).Value = Globals.Mitarbeiternr
+        ' The value comes from the mitarbeiternr argument and is sent as VarChar.
+        selectcommand.Parameters(3).Value = mitarbeiternr
         selectcommand.CommandType = CommandType.StoredProcedure
         selectcommand.Connection = connection
 
-        ' Errors are discarded. A failed load leaves Tabledata without tables, and later access to
-        ' Tables(0) then throws.
+        ' Errors go on to the caller, after the connection is closed.
         Try
             connection.ConnectionString = sConnectionString
             connection.Open()
@@ -161,6 +159,7 @@ Public Class DomainTable
 
 
         Catch e As Exception
+            Throw
         Finally
             connection.Close()
             da.Dispose()
@@ -169,7 +168,7 @@ Public Class DomainTable
 
     End Sub
 
-    Sub Load_Data_2Key(ByVal tablename As String, ByVal KeyValue As String, ByVal mitarbeiternr As Integer, ByVal KeyValue2 As String)
+    Sub Load_Data_2Key(ByVal tablename As String, ByVal KeyValue As String, ByVal mitarbeiternr As Integer, ByVal KeyValue2 As String, Optional ByVal Fokus As Integer = 0)
         Tabledata.Tables.Clear()
         Dim selectcommand As New SqlCommand
         selectcommand.CommandText = Select_Proc_Bottomtable2
@@ -180,11 +179,11 @@ Public Class DomainTable
         selectcommand.Parameters.Add("@mitarbeiternr", SqlDbType.VarChar, 255)
 
         selectcommand.Parameters(0).Value = 0
-        selectcommand.Parameters(1).Value = 0
+        selectcommand.Parameters(1).Value = Fokus
         selectcommand.Parameters(2).Value = KeyValue
         selectcommand.Parameters(3).Value = KeyValue2
 
-        selectcommand.Parameters(4).Value = Globals.Mitarbeiternr
+        selectcommand.Parameters(4).Value = mitarbeiternr
         selectcommand.CommandType = CommandType.StoredProcedure
         selectcommand.Connection = connection
 
@@ -196,6 +195,7 @@ Public Class DomainTable
 
 
         Catch e As Exception
+            Throw
         Finally
             connection.Close()
             da.Dispose()
@@ -215,7 +215,7 @@ Public Class DomainTable
         selectcommand.Parameters(0).Value = 0
         selectcommand.Parameters(1).Value = Fokus
         selectcommand.Parameters(2).Value = KeyValue
-        selectcommand.Parameters(3).Value = Globals.Mitarbeiternr
+        selectcommand.Parameters(3).Value = mitarbeiternr
 
         selectcommand.CommandType = CommandType.StoredProcedure
         selectcommand.Connection = connection
@@ -228,6 +228,7 @@ Public Class DomainTable
             da.Fill(Tabledata, "Domaintable")
 
         Catch e As Exception
+            Throw
         Finally
             connection.Close()
             da.Dispose()
@@ -242,6 +243,7 @@ Public Class DomainTable
     Overridable Sub Load_Data()
         Tabledata.Tables.Clear()
         selectcommand.CommandText = Select_Proc
+        selectcommand.Parameters.Clear()
         selectcommand.Parameters.Add("@iErrorCode", SqlDbType.Int, 4)
         selectcommand.Parameters(0).Value = 0
 
@@ -255,6 +257,7 @@ Public Class DomainTable
             da.Fill(Tabledata, "Domaintable")
 
         Catch e As Exception
+            Throw
         Finally
             connection.Close()
             da.Dispose()
@@ -282,6 +285,7 @@ Public Class DomainTable
             da.Fill(BaseData, "Basedata")
 
         Catch e As Exception
+            Throw
         Finally
             connection.Close()
             da.Dispose()
@@ -362,9 +366,15 @@ Public Class DomainTable
             Return SqlDbType.DateTime
         ElseIf col.DataType.Name = "Double" Then
             Return SqlDbType.Float
+        ElseIf col.DataType.Name = "Decimal" Then
+            Return SqlDbType.Decimal
+        ElseIf col.DataType.Name = "Int16" Then
+            Return SqlDbType.SmallInt
+        ElseIf col.DataType.Name = "Int64" Then
+            Return SqlDbType.BigInt
         Else
-            ' Int16, Int64, Decimal and other unmapped types show the type name and return
-            ' SqlDbType value 0, which is BigInt.
+            ' Other unmapped types show the type name and return SqlDbType value 0, which is
+            ' BigInt.
             MsgBox(col.DataType.Name)
         End If
 
@@ -416,6 +426,7 @@ Public Class DomainTable
             da.Fill(Tabledata, "Domaintable")
 
         Catch e As Exception
+            Throw
         Finally
             connection.Close()
             da.Dispose()
