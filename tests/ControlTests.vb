@@ -222,8 +222,7 @@ Public Class ControlTests
         Assert.That(Dokument.sBezeichnung.Value, [Is].EqualTo("Webseite"))
 
         ' Dragging something that is neither files nor text over the grid is refused.
-        Dim deEnter As New DragEventArgs(New DataObject(DataFormats.Bitmap, New Bitmap(1, 1)), 0, 10, 40, DragDropEffects.All, DragDropEffects.All)
-        GetType(Control).GetMethod("OnDragEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grid(ctl), New Object() {deEnter})
+        Dim deEnter As DragEventArgs = Drop(Grid(ctl), New DataObject(DataFormats.Bitmap, New Bitmap(1, 1)), "OnDragEnter")
         Assert.That(deEnter.Effect, [Is].EqualTo(DragDropEffects.None))
     End Sub
 

@@ -143,12 +143,14 @@ Public MustInherit Class TestBase
     End Function
 
     ''' <summary>
-    ''' Drops data on the grid as a drag and drop from another program does.
+    ''' Drops data on the grid as a drag and drop from another program does; sStep "OnDragEnter" only
+    ''' drags it over the grid. Returns the event's arguments with the effect the grid chose.
     ''' </summary>
-    Protected Shared Sub Drop(ByVal grdTarget As C1TrueDBGrid, ByVal doData As DataObject)
+    Protected Shared Function Drop(ByVal grdTarget As C1TrueDBGrid, ByVal doData As DataObject, Optional ByVal sStep As String = "OnDragDrop") As DragEventArgs
         Dim deArgs As New DragEventArgs(doData, 0, 10, 40, DragDropEffects.All, DragDropEffects.All)
-        GetType(Control).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grdTarget, New Object() {deArgs})
-    End Sub
+        GetType(Control).GetMethod(sStep, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grdTarget, New Object() {deArgs})
+        Return deArgs
+    End Function
 
     Protected Shared Sub Pump()
         For i As Integer = 1 To 5
