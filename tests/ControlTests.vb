@@ -3,13 +3,13 @@ Imports TalbeRix
 Imports TalbeRix.DMS
 
 ''' <summary>
-''' The document list control, run in a window as a host program runs it (jobs J1 to J8, J10).
+''' The document list control, run in a window as a host program runs it.
 ''' </summary>
 Public Class ControlTests
     Inherits TestBase
 
     <Test>
-    Public Sub J1_Load_lists_the_active_documents_of_product_and_kind_with_the_column_settings()
+    Public Sub Load_lists_the_active_documents_of_product_and_kind_with_the_column_settings()
         Dim P As Integer = NewProduktNr()
         Dim nPdf As Integer = AddDocument(P, 1, "Plan", "plan.pdf")
         Dim nWord As Integer = AddDocument(P, 1, "Brief", "brief.docx")
@@ -52,7 +52,7 @@ Public Class ControlTests
     End Sub
 
     <Test>
-    Public Sub J2_Show_Toolbar_and_Show_Editfunctions_hide_the_toolbar_and_the_edit_commands()
+    Public Sub Show_Toolbar_and_Show_Editfunctions_hide_the_toolbar_and_the_edit_commands()
         Dim ctl As Dokumente = Host(NewProduktNr())
         Dim sEdit() As String = {"ToolStripButton1", "ToolStripButton2", "ToolStripButton4", "NeuesDokumentToolStripMenuItem",
                                  "DokumentInformationenBearbeitenToolStripMenuItem", "DokumentLöschenToolStripMenuItem"}
@@ -72,7 +72,7 @@ Public Class ControlTests
     End Sub
 
     <Test>
-    Public Sub J3_New_document_inserts_a_record_that_saving_fills_with_the_file()
+    Public Sub New_document_inserts_a_record_that_saving_fills_with_the_file()
         Dim P As Integer = NewProduktNr()
         Dim nBefore As Integer = AddDocument(P, 1, "Vorher", "vorher.pdf")
         Dim bContent() As Byte = Text.Encoding.UTF8.GetBytes("Inhalt von " & P)
@@ -99,7 +99,7 @@ Public Class ControlTests
     End Sub
 
     <Test>
-    Public Sub J4_Edit_loads_the_current_row_and_the_list_keeps_row_and_filter()
+    Public Sub Edit_loads_the_current_row_and_the_list_keeps_row_and_filter()
         Dim P As Integer = NewProduktNr()
         Dim n1 As Integer = AddDocument(P, 1, "Erstes", "a.pdf")
         Dim n2 As Integer = AddDocument(P, 1, "Zweites", "b.pdf")
@@ -123,7 +123,7 @@ Public Class ControlTests
     End Sub
 
     <Test>
-    Public Sub J5_Deactivate_from_the_list_and_from_the_dialog_keeps_the_record_inactive()
+    Public Sub Deactivate_from_the_list_and_from_the_dialog_keeps_the_record_inactive()
         Dim P As Integer = NewProduktNr()
         Dim n1 As Integer = AddDocument(P, 1, "Eins", "a.pdf")
         Dim n2 As Integer = AddDocument(P, 1, "Zwei", "b.pdf")
@@ -151,7 +151,7 @@ Public Class ControlTests
     End Sub
 
     <Test>
-    Public Sub J6_Open_writes_the_stored_content_under_TempFilePath()
+    Public Sub Open_writes_the_stored_content_under_TempFilePath()
         Dim P As Integer = NewProduktNr()
         Dim bContent() As Byte = {37, 80, 68, 70, 0, 1, 2, 255}
         Dim sName As String = "offen" & P & ".pdf"
@@ -176,7 +176,7 @@ Public Class ControlTests
     End Sub
 
     <Test>
-    Public Sub J7_Dropped_files_open_one_prefilled_dialog_each_and_are_stored()
+    Public Sub Dropped_files_open_one_prefilled_dialog_each_and_are_stored()
         Dim P As Integer = NewProduktNr()
         Dim sFiles() As String = {TempFile("drop1_" & P & ".pdf", {1, 2, 3}), TempFile("drop2_" & P & ".xlsx", {4, 5})}
         Dim ctl As Dokumente = Host(P)
@@ -200,7 +200,7 @@ Public Class ControlTests
     End Sub
 
     <Test>
-    Public Sub J8_A_dropped_web_link_opens_the_hyperlink_dialog_and_is_stored()
+    Public Sub A_dropped_web_link_opens_the_hyperlink_dialog_and_is_stored()
         Dim P As Integer = NewProduktNr()
         Dim sLink As String = "http://example.org/dokument/" & P
         Dim ctl As Dokumente = Host(P)
@@ -227,7 +227,7 @@ Public Class ControlTests
     End Sub
 
     <Test>
-    Public Sub J10_Get_Dokumente_and_Exists_Testdrehbuch_answer_callers()
+    Public Sub Get_Dokumente_and_Exists_Testdrehbuch_answer_callers()
         Dim P As Integer = NewProduktNr()
         Dim Dokument As New clsDok
         Assert.That(Dokument.Exists_Testdrehbuch(P), [Is].EqualTo(-1))

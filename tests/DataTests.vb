@@ -5,13 +5,13 @@ Imports TalbeRix.QUAVAREL.VV.DB
 Imports TalbeRix.QUAVAREL.VV.Sysadmin
 
 ''' <summary>
-''' The data classes as callers use them (jobs J11, J12, J14 and the rules below them).
+''' The data classes as callers use them and the rules below them.
 ''' </summary>
 Public Class DataTests
     Inherits TestBase
 
     <Test>
-    Public Sub J11_Storage_locations_are_inserted_updated_loaded_and_bound_to_a_grid()
+    Public Sub Storage_locations_are_inserted_updated_loaded_and_bound_to_a_grid()
         Dim n As Integer = AddDocument(NewProduktNr(), 1, "Abgelegt", "abgelegt.pdf")
         Dim Orte As New DomainTable("Dokumentablageort", 0, Str(n))
         Assert.That(Orte.Tabledata.Tables(0).Rows.Count, [Is].EqualTo(0))
@@ -45,7 +45,7 @@ Public Class DataTests
     End Sub
 
     <Test>
-    Public Sub J12_Master_data_lists_a_table_in_order_and_the_boards_of_a_type()
+    Public Sub Master_data_lists_a_table_in_order_and_the_boards_of_a_type()
         Dim tblTypen As DataTable = New clsStammdaten().Get_Stammdaten("lc_Dokumenttyp", "Bezeichnung")
         Dim lstNamen = tblTypen.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Bezeichnung"))).ToList()
         Assert.That(lstNamen, [Is].Ordered)
@@ -61,7 +61,7 @@ Public Class DataTests
     End Sub
 
     <Test>
-    Public Sub J14_Data_classes_insert_select_update_and_delete_their_rows()
+    Public Sub Data_classes_insert_select_update_and_delete_their_rows()
         Roundtrip(New clsLC_Dokument, "iDokumentNr", "sBezeichnung")
         Roundtrip(New clsLC_Dokumenttyp, "iDokumenttypnr", "sBezeichnung")
         Roundtrip(New clsLC_DokumentAblageort, "iDokumentablageortNr", "sAblageort")

@@ -2,7 +2,7 @@ Imports TalbeRix
 Imports TalbeRix.DMS
 
 ''' <summary>
-''' The document dialog on its own (job J9 and the rules of saving and closing).
+''' The document dialog on its own and the rules of saving and closing.
 ''' </summary>
 Public Class DialogTests
     Inherits TestBase
@@ -14,7 +14,7 @@ Public Class DialogTests
     End Function
 
     <Test>
-    Public Sub J9_Copy_and_new_record_then_quit_removes_only_the_unsaved_new_record()
+    Public Sub Copy_and_new_record_then_quit_removes_only_the_unsaved_new_record()
         Dim P As Integer = NewProduktNr()
         Dim n As Integer = AddDocument(P, 1, "Vorlage", "vorlage.pdf")
         Dim frm As frmDokument = Open(New frmDokument(n, 1, P, False, False))
@@ -36,7 +36,7 @@ Public Class DialogTests
     End Sub
 
     <Test>
-    Public Sub J9_Closing_with_changes_asks_and_Cancel_keeps_No_drops_Yes_saves()
+    Public Sub Closing_with_changes_asks_and_Cancel_keeps_No_drops_Yes_saves()
         Dim P As Integer = NewProduktNr()
         Dim frm As frmDokument = Open(New frmDokument(0, 1, P, False, True))
         Dim nNew As Integer = CInt(New Dokumente With {.ConnectionString = ConnectionString, .Doktype = 1}.Get_Dokumente(P).Rows(0)("Dokumentnr"))
@@ -59,7 +59,7 @@ Public Class DialogTests
     End Sub
 
     <Test>
-    Public Sub J9_Type_Hyperlink_switches_the_panel_and_the_date_picker_fills_the_version_date()
+    Public Sub Type_Hyperlink_switches_the_panel_and_the_date_picker_fills_the_version_date()
         Dim P As Integer = NewProduktNr()
         Dim n As Integer = AddDocument(P, 1, "Datiert", "")
         Dim frm As frmDokument = Open(New frmDokument(n, 1, P, False, False))

@@ -2,7 +2,7 @@ Imports C1.Win.C1TrueDBGrid
 Imports TalbeRix.Utils
 
 ''' <summary>
-''' The stored column settings applied to a grid (job J13).
+''' The stored column settings applied to a grid.
 ''' </summary>
 Public Class GridSettingsTests
     Inherits TestBase
@@ -23,7 +23,7 @@ Public Class GridSettingsTests
     End Sub
 
     <Test>
-    Public Sub J13_Settings_give_captions_widths_order_and_the_Aktiv_filter_in_all_three_variants()
+    Public Sub Settings_give_captions_widths_order_and_the_Aktiv_filter_in_all_three_variants()
         Dim Spalten As New Tabellenspalte
         Dim Einstellungen As New MySpaltenTitel ' loads the stored settings into Globals.spaltendaten
         If TalbeRix.Globals.spaltendaten.Select("Tabelle = 'Testliste'").Length = 0 Then
