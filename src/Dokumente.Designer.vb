@@ -25,10 +25,10 @@ Partial Class Dokumente
         Me.components = New System.ComponentModel.Container
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Dokumente))
         Me.ToolStrip1 = New System.Windows.Forms.ToolStrip
-        Me.ToolStripButton1 = New System.Windows.Forms.ToolStripButton
-        Me.ToolStripButton4 = New System.Windows.Forms.ToolStripButton
-        Me.ToolStripButton2 = New System.Windows.Forms.ToolStripButton
-        Me.ToolStripButton3 = New System.Windows.Forms.ToolStripButton
+        Me.TSBtnNew = New System.Windows.Forms.ToolStripButton
+        Me.TSBtnEdit = New System.Windows.Forms.ToolStripButton
+        Me.TSBtnDelete = New System.Windows.Forms.ToolStripButton
+        Me.TSBtnShow = New System.Windows.Forms.ToolStripButton
         Me.ImageListeDocIcon = New System.Windows.Forms.ImageList(Me.components)
         Me.C1Dokumente = New C1.Win.C1TrueDBGrid.C1TrueDBGrid
         Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
@@ -44,48 +44,48 @@ Partial Class Dokumente
         'ToolStrip1
         '
         Me.ToolStrip1.AllowDrop = True
-        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButton1, Me.ToolStripButton4, Me.ToolStripButton2, Me.ToolStripButton3})
+        Me.ToolStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.TSBtnNew, Me.TSBtnEdit, Me.TSBtnDelete, Me.TSBtnShow})
         Me.ToolStrip1.Location = New System.Drawing.Point(0, 0)
         Me.ToolStrip1.Name = "ToolStrip1"
         Me.ToolStrip1.Size = New System.Drawing.Size(625, 25)
         Me.ToolStrip1.TabIndex = 0
         Me.ToolStrip1.Text = "ToolStrip1"
         '
-        'ToolStripButton1
+        'TSBtnNew
         '
-        Me.ToolStripButton1.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ToolStripButton1.Image = CType(resources.GetObject("ToolStripButton1.Image"), System.Drawing.Image)
-        Me.ToolStripButton1.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ToolStripButton1.Name = "ToolStripButton1"
-        Me.ToolStripButton1.Size = New System.Drawing.Size(23, 22)
-        Me.ToolStripButton1.Text = "Neues Dokument"
+        Me.TSBtnNew.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TSBtnNew.Image = CType(resources.GetObject("TSBtnNew.Image"), System.Drawing.Image)
+        Me.TSBtnNew.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.TSBtnNew.Name = "TSBtnNew"
+        Me.TSBtnNew.Size = New System.Drawing.Size(23, 22)
+        Me.TSBtnNew.Text = "Neues Dokument"
         '
-        'ToolStripButton4
+        'TSBtnEdit
         '
-        Me.ToolStripButton4.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ToolStripButton4.Image = CType(resources.GetObject("ToolStripButton4.Image"), System.Drawing.Image)
-        Me.ToolStripButton4.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ToolStripButton4.Name = "ToolStripButton4"
-        Me.ToolStripButton4.Size = New System.Drawing.Size(23, 22)
-        Me.ToolStripButton4.Text = "Dokumentinformationen bearbeiten"
+        Me.TSBtnEdit.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TSBtnEdit.Image = CType(resources.GetObject("TSBtnEdit.Image"), System.Drawing.Image)
+        Me.TSBtnEdit.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.TSBtnEdit.Name = "TSBtnEdit"
+        Me.TSBtnEdit.Size = New System.Drawing.Size(23, 22)
+        Me.TSBtnEdit.Text = "Dokumentinformationen bearbeiten"
         '
-        'ToolStripButton2
+        'TSBtnDelete
         '
-        Me.ToolStripButton2.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ToolStripButton2.Image = CType(resources.GetObject("ToolStripButton2.Image"), System.Drawing.Image)
-        Me.ToolStripButton2.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ToolStripButton2.Name = "ToolStripButton2"
-        Me.ToolStripButton2.Size = New System.Drawing.Size(23, 22)
-        Me.ToolStripButton2.Text = "Dokument löschen"
+        Me.TSBtnDelete.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TSBtnDelete.Image = CType(resources.GetObject("TSBtnDelete.Image"), System.Drawing.Image)
+        Me.TSBtnDelete.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.TSBtnDelete.Name = "TSBtnDelete"
+        Me.TSBtnDelete.Size = New System.Drawing.Size(23, 22)
+        Me.TSBtnDelete.Text = "Dokument löschen"
         '
-        'ToolStripButton3
+        'TSBtnShow
         '
-        Me.ToolStripButton3.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
-        Me.ToolStripButton3.Image = CType(resources.GetObject("ToolStripButton3.Image"), System.Drawing.Image)
-        Me.ToolStripButton3.ImageTransparentColor = System.Drawing.Color.Magenta
-        Me.ToolStripButton3.Name = "ToolStripButton3"
-        Me.ToolStripButton3.Size = New System.Drawing.Size(23, 22)
-        Me.ToolStripButton3.Text = "Dokument anzeigen"
+        Me.TSBtnShow.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TSBtnShow.Image = CType(resources.GetObject("TSBtnShow.Image"), System.Drawing.Image)
+        Me.TSBtnShow.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.TSBtnShow.Name = "TSBtnShow"
+        Me.TSBtnShow.Size = New System.Drawing.Size(23, 22)
+        Me.TSBtnShow.Text = "Dokument anzeigen"
         '
         'ImageListeDocIcon
         '
@@ -173,12 +173,12 @@ Partial Class Dokumente
 
     End Sub
     Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
-    Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TSBtnNew As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TSBtnDelete As System.Windows.Forms.ToolStripButton
     Friend WithEvents ImageListeDocIcon As System.Windows.Forms.ImageList
     Friend WithEvents C1Dokumente As C1.Win.C1TrueDBGrid.C1TrueDBGrid
-    Friend WithEvents ToolStripButton4 As System.Windows.Forms.ToolStripButton
-    Friend WithEvents ToolStripButton3 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TSBtnEdit As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TSBtnShow As System.Windows.Forms.ToolStripButton
     Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents NeuesDokumentToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DokumentInformationenBearbeitenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

@@ -129,16 +129,16 @@ Public Class Dokumente
         ' The view button and view menu item are never hidden, so documents can still be opened
         ' when editing is switched off.
         If Show_Editfunctions Then
-            ToolStripButton1.Visible = True
-            ToolStripButton2.Visible = True
-            ToolStripButton4.Visible = True
+            TSBtnNew.Visible = True
+            TSBtnDelete.Visible = True
+            TSBtnEdit.Visible = True
             NeuesDokumentToolStripMenuItem.Visible = True
             DokumentInformationenBearbeitenToolStripMenuItem.Visible = True
             DokumentLöschenToolStripMenuItem.Visible = True
         Else
-            ToolStripButton1.Visible = False
-            ToolStripButton2.Visible = False
-            ToolStripButton4.Visible = False
+            TSBtnNew.Visible = False
+            TSBtnDelete.Visible = False
+            TSBtnEdit.Visible = False
             NeuesDokumentToolStripMenuItem.Visible = False
             DokumentInformationenBearbeitenToolStripMenuItem.Visible = False
             DokumentLöschenToolStripMenuItem.Visible = False
@@ -483,21 +483,21 @@ Public Class Dokumente
         End Try
     End Sub
 
-    Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
+    Private Sub TSBtnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSBtnNew.Click
         NeuesDokumentToolStripMenuItem_Click(sender, e)
     End Sub
 
-    Private Sub ToolStripButton4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton4.Click
+    Private Sub TSBtnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSBtnEdit.Click
         DokumentInformationenBearbeitenToolStripMenuItem_Click(sender, e)
 
     End Sub
 
-    Private Sub ToolStripButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click
+    Private Sub TSBtnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSBtnDelete.Click
         DokumentLöschenToolStripMenuItem_Click(sender, e)
 
     End Sub
 
-    Private Sub ToolStripButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton3.Click
+    Private Sub TSBtnShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSBtnShow.Click
         DokumentanzeigenToolStripMenuItem_Click(sender, e)
 
     End Sub

@@ -54,14 +54,14 @@ Public Class ControlTests
     <Test>
     Public Sub Show_Toolbar_and_Show_Editfunctions_hide_the_toolbar_and_the_edit_commands()
         Dim ctl As Dokumente = Host(NewProduktNr())
-        Dim sEdit() As String = {"ToolStripButton1", "ToolStripButton2", "ToolStripButton4", "NeuesDokumentToolStripMenuItem",
+        Dim sEdit() As String = {"TSBtnNew", "TSBtnDelete", "TSBtnEdit", "NeuesDokumentToolStripMenuItem",
                                  "DokumentInformationenBearbeitenToolStripMenuItem", "DokumentLöschenToolStripMenuItem"}
 
         ctl.Show_Editfunctions = False
         For Each sName As String In sEdit
             Assert.That(Item(ctl, sName).Available, [Is].False, sName)
         Next
-        Assert.That(Item(ctl, "ToolStripButton3").Available, [Is].True)
+        Assert.That(Item(ctl, "TSBtnShow").Available, [Is].True)
         Assert.That(Item(ctl, "DokumentanzeigenToolStripMenuItem").Available, [Is].True)
 
         ctl.Show_Editfunctions = True
@@ -87,7 +87,7 @@ Public Class ControlTests
                                 SaveAndQuit(frm)
                             End Sub)
 
-        Item(ctl, "ToolStripButton1").PerformClick()
+        Item(ctl, "TSBtnNew").PerformClick()
 
         Dim Dokument As clsDok = LoadDocument(nBefore + 1)
         Assert.That(Dokument.sBezeichnung.Value, [Is].EqualTo("Neu"))
@@ -132,10 +132,10 @@ Public Class ControlTests
         grd.Bookmark = 0
 
         Answers.Enqueue(DialogResult.No)
-        Item(ctl, "ToolStripButton2").PerformClick()
+        Item(ctl, "TSBtnDelete").PerformClick()
         Assert.That(ShownValues(grd), [Is].EqualTo({n1, n2}))
         Answers.Enqueue(DialogResult.Yes)
-        Item(ctl, "ToolStripButton2").PerformClick()
+        Item(ctl, "TSBtnDelete").PerformClick()
         Assert.That(LoadDocument(n1).bAktiv.Value, [Is].False)
         Assert.That(ShownValues(grd), [Is].EqualTo({n2}))
 
@@ -143,7 +143,7 @@ Public Class ControlTests
                                 Answers.Enqueue(DialogResult.Yes)
                                 Item(frm, "TSBtnDelete").PerformClick()
                             End Sub)
-        Item(ctl, "ToolStripButton4").PerformClick()
+        Item(ctl, "TSBtnEdit").PerformClick()
         Assert.That(LoadDocument(n2).bAktiv.Value, [Is].False)
         Assert.That(LoadDocument(n2).sBezeichnung.Value, [Is].EqualTo("Zwei"))
         Assert.That(ShownValues(grd), [Is].Empty)
@@ -159,7 +159,7 @@ Public Class ControlTests
         Assert.That(New clsDok().Save_File(n, TempFile("quelle" & P, bContent)), [Is].True)
         Dim ctl As Dokumente = Host(P)
 
-        Item(ctl, "ToolStripButton3").PerformClick()
+        Item(ctl, "TSBtnShow").PerformClick()
 
         Assert.That(IO.File.ReadAllBytes(IO.Path.Combine(TempPath, sName)), [Is].EqualTo(bContent))
 
