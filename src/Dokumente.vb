@@ -448,8 +448,7 @@ Public Class Dokumente
     Private Sub DokumentLöschenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DokumentLöschenToolStripMenuItem.Click
 
         Try
-            If MsgBox("Dokument wirklich löschen?", MsgBoxStyle.OkCancel Or _
-                               MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Question) = _
+            If MsgBox("Dokument wirklich löschen?", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question) = _
                                MsgBoxResult.Yes Then
                 ' The record to delete is taken from Dokumentnr of the current row.
                 Dokument.Delete_Dokument(CInt(C1Dokumente.Columns("Dokumentnr").Value))

@@ -56,7 +56,7 @@ Partial Class frmDokument
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog
         Me.txtDateiname = New System.Windows.Forms.TextBox
         Me.txtOriginalFilename_incl_path = New System.Windows.Forms.TextBox
-        Me.brnFileOpen = New System.Windows.Forms.Button
+        Me.btnFileOpen = New System.Windows.Forms.Button
         Me.btnDokumentAnzeigen = New System.Windows.Forms.Button
         Me.lblEx = New System.Windows.Forms.Label
         Me.Panel1 = New System.Windows.Forms.Panel
@@ -362,14 +362,14 @@ Partial Class frmDokument
         Me.txtOriginalFilename_incl_path.TabIndex = 12
         Me.txtOriginalFilename_incl_path.Visible = False
         '
-        'brnFileOpen
+        'btnFileOpen
         '
-        Me.brnFileOpen.Image = CType(resources.GetObject("brnFileOpen.Image"), System.Drawing.Image)
-        Me.brnFileOpen.Location = New System.Drawing.Point(363, 55)
-        Me.brnFileOpen.Name = "brnFileOpen"
-        Me.brnFileOpen.Size = New System.Drawing.Size(24, 24)
-        Me.brnFileOpen.TabIndex = 9
-        Me.brnFileOpen.UseVisualStyleBackColor = True
+        Me.btnFileOpen.Image = CType(resources.GetObject("btnFileOpen.Image"), System.Drawing.Image)
+        Me.btnFileOpen.Location = New System.Drawing.Point(363, 55)
+        Me.btnFileOpen.Name = "btnFileOpen"
+        Me.btnFileOpen.Size = New System.Drawing.Size(24, 24)
+        Me.btnFileOpen.TabIndex = 9
+        Me.btnFileOpen.UseVisualStyleBackColor = True
         '
         'btnDokumentAnzeigen
         '
@@ -439,7 +439,7 @@ Partial Class frmDokument
         Me.pnlDokument.Controls.Add(Me.lbldatei)
         Me.pnlDokument.Controls.Add(Me.txtFilename)
         Me.pnlDokument.Controls.Add(Me.txtDateiname)
-        Me.pnlDokument.Controls.Add(Me.brnFileOpen)
+        Me.pnlDokument.Controls.Add(Me.btnFileOpen)
         Me.pnlDokument.Dock = System.Windows.Forms.DockStyle.Top
         Me.pnlDokument.Location = New System.Drawing.Point(0, 189)
         Me.pnlDokument.Name = "pnlDokument"
@@ -513,7 +513,7 @@ Partial Class frmDokument
     Friend WithEvents cboxDokumenttyp As System.Windows.Forms.ComboBox
     Friend WithEvents txtFilename As System.Windows.Forms.TextBox
     Friend WithEvents lbldatei As System.Windows.Forms.Label
-    Friend WithEvents brnFileOpen As System.Windows.Forms.Button
+    Friend WithEvents btnFileOpen As System.Windows.Forms.Button
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents txtDateiname As System.Windows.Forms.TextBox
     Friend WithEvents txtOriginalFilename_incl_path As System.Windows.Forms.TextBox

@@ -44,9 +44,7 @@ Public Class frmDokument
             Exit Function
         End If
         If FormDataChanged Then
-            ' AbortRetryIgnore (2) plus OkCancel (1) gives 3, the Yes/No/Cancel button set, so the
-            ' cases below match; Question adds 32.
-            Select Case MsgBox("Möchten Sie die Änderungen speichern?", MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.OkCancel + MsgBoxStyle.Question)
+            Select Case MsgBox("Möchten Sie die Änderungen speichern?", MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question)
 
                 Case MsgBoxResult.Cancel
                     Check_Changes = False
@@ -229,9 +227,8 @@ Public Class frmDokument
         txtBezeichnung.Focus()
     End Sub
 
-    Private Sub TSBtnDelete_Click(ByVal senderBeendenToolStripMenuItem As System.Object, ByVal e As System.EventArgs) Handles TSBtnDelete.Click
-        ' 36 is YesNo (4) plus Question (32).
-        If MsgBox("Das Dokument wirklich löschen?", 36) = MsgBoxResult.Yes Then
+    Private Sub TSBtnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSBtnDelete.Click
+        If MsgBox("Das Dokument wirklich löschen?", MsgBoxStyle.YesNo + MsgBoxStyle.Question) = MsgBoxResult.Yes Then
             Dokument.Delete_Dokument(Dokument.iDokumentNr.Value)
             Me.Close()
         End If
@@ -350,7 +347,7 @@ Public Class frmDokument
             Next
         End If
 
-        If L.Count - 1 > -1 Then
+        If L.Count > 0 Then
             Return True
         Else
             Return False
@@ -474,7 +471,7 @@ Public Class frmDokument
     End Function
 #End Region
 
-    Private Sub brnFileOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles brnFileOpen.Click
+    Private Sub btnFileOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFileOpen.Click
 
         OpenFileDialog1.ShowDialog()
         If Not OpenFileDialog1.FileName = "" Then
