@@ -1,7 +1,7 @@
 Imports System.Data
 Imports System.Data.SqlClient
 
-Namespace quavarel.vv.db
+Namespace QUAVAREL.VV.DB
     ''' <summary>
     ''' Each call opens its own SqlConnection from sConnectionString instead of using the shared
     ''' conn. The Finally block always closes it.
