@@ -181,7 +181,6 @@ Public Class Dokumente
             End Try
             ' Rebinding the grid resets the Aktiv filter and the current row, so both are saved
             ' here and restored afterwards.
-            RowBookmark = 0
             RowBookmark = C1Dokumente.Bookmark
             ' The grid is kept disabled while its data source is replaced.
             C1Dokumente.Enabled = False
@@ -238,7 +237,6 @@ Public Class Dokumente
     Private Sub Set_Imagevalues(ByRef c1data As C1.Win.C1TrueDBGrid.C1TrueDBGrid, _
         ByRef imglist As ImageList)
 
-        Dim i As Integer = 0
         Dim j As Integer
         Dim LastnameChar As String
         Dim docfilename As String
@@ -249,7 +247,7 @@ Public Class Dokumente
         ' The DokIcon number written here must match both the image index in ImageListeDocIcon and
         ' the ValueItem value added below. All three must stay in the same order: 0 PDF, 1 Word, 2
         ' Excel, 3 PowerPoint, 4 web, 5 mail, 6 other, 7 picture.
-        For j = i To dtDokumente.Rows.Count - 1
+        For j = 0 To dtDokumente.Rows.Count - 1
 
             docfilename = dtDokumente.Rows(j).Item("Filename")
 
@@ -320,21 +318,21 @@ Public Class Dokumente
 
 
         myvaluepdf.DisplayValue = bm
-        myvaluepdf.Value = CStr(0)
+        myvaluepdf.Value = "0"
         mywordvalue.DisplayValue = dm
-        mywordvalue.Value = CStr(1)
+        mywordvalue.Value = "1"
         myexcelvalue.DisplayValue = em
-        myexcelvalue.Value = CStr(2)
+        myexcelvalue.Value = "2"
         mypptvalue.DisplayValue = fm
-        mypptvalue.Value = CStr(3)
+        mypptvalue.Value = "3"
         myhtmlvalue.DisplayValue = gm
-        myhtmlvalue.Value = CStr(4)
+        myhtmlvalue.Value = "4"
         mymsgvalue.DisplayValue = hm
-        mymsgvalue.Value = CStr(5)
+        mymsgvalue.Value = "5"
         myunknownvalue.DisplayValue = im
-        myunknownvalue.Value = CStr(6)
+        myunknownvalue.Value = "6"
         myJPGvalue.DisplayValue = jm
-        myJPGvalue.Value = CStr(7)
+        myJPGvalue.Value = "7"
 
         Try
             c1data.Columns("DokIcon").ValueItems.Values.Add(myvaluepdf)

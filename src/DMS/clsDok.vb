@@ -19,7 +19,7 @@ Namespace DMS
         Private DocMgmt As New MyDocMgmt
         Public Dokumente As New DataTable
         Public Neuer_Datensatz As Boolean = False
-        Public Stammdaten As New quavarel.vv.db.clsStammdaten
+        Public Stammdaten As New QUAVAREL.VV.DB.clsStammdaten
         Public Dokumentablageort As Sysadmin.DomainTable
 
 
@@ -57,13 +57,11 @@ Namespace DMS
 
             Dim key As New DB.clsMyKey_Tabelle
             key.cpMainConnectionProvider = conn
-            Dim db_key As Long = key.get_dbkey("LC_Dokument")
+            Dim db_key As Integer = key.get_dbkey("LC_Dokument")
             key.Dispose()
 
             MyBase.cpMainConnectionProvider = conn
 
-            ' db_key is a Long, and assigning it narrows to Int32. A key above 2147483647 throws
-            ' OverflowException.
             Me.iDokumentNr = db_key
             ' All other loaded fields are kept, so the copy keeps the file, blob and bAktiv of its
             ' source.
@@ -113,7 +111,7 @@ Namespace DMS
         Public Function Add_New(Elementnr As Integer, doktype As Integer) As Integer
             Dim key As New DB.clsMyKey_Tabelle
             key.cpMainConnectionProvider = conn
-            Dim db_key As Long = key.get_dbkey("LC_Dokument")
+            Dim db_key As Integer = key.get_dbkey("LC_Dokument")
             key.Dispose()
 
             Me.iDokumentNr = db_key
@@ -182,9 +180,9 @@ Namespace DMS
 
                     ' Keyvalue is sent as VarChar(255), so the procedure receives its decimal
                     ' text, e.g. 42 becomes "42".
-                    .Parameters.Add(New System.Data.SqlClient.SqlParameter("@keyvalue", System.Data.SqlDbType.VarChar, 255, System.Data.ParameterDirection.Input, True, CType(10, Byte), CType(0, Byte), "", System.Data.DataRowVersion.Proposed, Keyvalue))
-                    .Parameters.Add(New System.Data.SqlClient.SqlParameter("@doktype", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(10, Byte), CType(0, Byte), "", System.Data.DataRowVersion.Proposed, Doktype))
-                    .Parameters.Add(New System.Data.SqlClient.SqlParameter("@mitarbeiternr", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, CType(10, Byte), CType(0, Byte), "", System.Data.DataRowVersion.Proposed, Mitarbeiternr))
+                    .Parameters.Add(New System.Data.SqlClient.SqlParameter("@keyvalue", System.Data.SqlDbType.VarChar, 255, System.Data.ParameterDirection.Input, True, 10, 0, "", System.Data.DataRowVersion.Proposed, Keyvalue))
+                    .Parameters.Add(New System.Data.SqlClient.SqlParameter("@doktype", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, 10, 0, "", System.Data.DataRowVersion.Proposed, Doktype))
+                    .Parameters.Add(New System.Data.SqlClient.SqlParameter("@mitarbeiternr", System.Data.SqlDbType.Int, 4, System.Data.ParameterDirection.Input, True, 10, 0, "", System.Data.DataRowVersion.Proposed, Mitarbeiternr))
 
                     da.Fill(dt)
                     Return dt
@@ -205,8 +203,7 @@ Namespace DMS
         End Function
 
         Function Exists_Testdrehbuch(Applikationnr As Integer) As Integer
-            Dim dt As New DataTable
-            dt = Me.Get_Dokumente(Applikationnr, 2)
+            Dim dt As DataTable = Me.Get_Dokumente(Applikationnr, 2)
             ' -1 means no document. Otherwise the result is the Dokumentnr of the first row, in
             ' the order the procedure returns.
             If dt.Rows.Count = 0 Then

@@ -121,15 +121,10 @@ Public Class Tabellenspalte
     ''' read.
     ''' </summary>
     Function Spaltentitel_aktualisieren(ByRef daten As Object, ByRef tablename As String, ByRef ds As DataSet)
-        Dim wert1 As Integer
-        wert1 = daten.Splits(0).DisplayColumns.Count
-
-        Dim str As String
         Tabelle = tablename
 
         For i As Integer = 0 To daten.Columns.Count - 1
-            str = daten.Columns(i).DataField
-            Feld = str
+            Feld = daten.Columns(i).DataField
             ' The properties read below hold the stored settings for Tabelle and Feld. If the
             ' lookup fails, the message is shown and the previous column's values stay in place.
             getspalte()
@@ -187,16 +182,10 @@ Public Class Tabellenspalte
     ''' for the grid.
     ''' </summary>
     Function Spaltentitel_aktualisieren(ByRef daten As Object, ByRef tablename As String, ByRef dt As System.Data.DataTable, Optional Aktiv_Spalte_True_Setzen As Boolean = True)
-        Dim XY As DataTable = New DataTable
-        Dim wert1 As Integer
-        wert1 = daten.Splits(0).DisplayColumns.Count
-        XY = dt
-        Dim str As String
         Tabelle = tablename
 
         For i As Integer = 0 To daten.Columns.Count - 1
-            str = daten.Columns(i).DataField
-            Feld = str
+            Feld = daten.Columns(i).DataField
             getspalte()
 
             daten.Columns(i).Caption = spaltenname
@@ -246,16 +235,10 @@ Public Class Tabellenspalte
     ''' Columns without a stored caption are collapsed. The aktiv column gets the given filter text.
     ''' </summary>
     Function Spaltentitel_aktualisieren_Optionaler_Aktiv_Filer(ByRef daten As Object, ByRef tablename As String, ByRef dt As System.Data.DataTable, Optional ByVal Aktiv_Filter As String = "")
-        Dim XY As DataTable = New DataTable
-        Dim wert1 As Integer
-        wert1 = daten.Splits(0).DisplayColumns.Count
-        XY = dt
-        Dim str As String
         Tabelle = tablename
 
         For i As Integer = 0 To daten.Columns.Count - 1
-            str = daten.Columns(i).DataField
-            Feld = str
+            Feld = daten.Columns(i).DataField
             getspalte()
             ' With no caption the column only gets width 0 and skips every other setting. Visible
             ' is left unchanged, and the column keeps its place in the order.

@@ -297,21 +297,20 @@ Public Class DomainTable
     ''' the row value of the column with the same name.
     ''' </summary>
     Private Sub Generate_Update_Statement()
-        Dim empty As Boolean = False
+        Dim inBaseData As Boolean = False
         UpdateCommand.CommandText = Update_Proc
         UpdateCommand.CommandType = CommandType.StoredProcedure
         UpdateCommand.Connection = connection
         UpdateCommand.Parameters.Clear()
         For Each col As DataColumn In Tabledata.Tables(0).Columns
-            empty = False
-            ' The variable empty is set to True when the column exists in BaseData.
+            inBaseData = False
             For Each basecol As DataColumn In BaseData.Tables(0).Columns
                 If col.ColumnName = basecol.ColumnName Then
-                    empty = True
+                    inBaseData = True
                     Exit For
                 End If
             Next
-            If empty Then
+            If inBaseData Then
                 UpdateCommand.Parameters.Add(New SqlParameter(Get_Prefix(col) & col.ColumnName, Get_SqlDBType(col), Get_Data_Fieldlen(col), col.ColumnName))
             End If
         Next
@@ -321,21 +320,21 @@ Public Class DomainTable
         da.UpdateCommand = UpdateCommand
     End Sub
     Private Sub Generate_Insert_Statement()
-        Dim empty As Boolean = False
+        Dim inBaseData As Boolean = False
         InsertCommand.CommandText = Insert_Proc
         InsertCommand.CommandType = CommandType.StoredProcedure
         InsertCommand.Connection = connection
         InsertCommand.Parameters.Clear()
         For Each col As DataColumn In Tabledata.Tables(0).Columns
-            empty = False
+            inBaseData = False
             For Each basecol As DataColumn In BaseData.Tables(0).Columns
                 If col.ColumnName = basecol.ColumnName Then
-                    empty = True
+                    inBaseData = True
                     Exit For
                 End If
             Next
 
-            If empty Then
+            If inBaseData Then
                 InsertCommand.Parameters.Add(New SqlParameter(Get_Prefix(col) & col.ColumnName, Get_SqlDBType(col), Get_Data_Fieldlen(col), col.ColumnName))
             End If
         Next
@@ -445,7 +444,7 @@ Public Class DomainTable
         ' The connection stays open only while the key is fetched.
         conn.OpenConnection()
         Dim mydbkey As Integer
-        mydbkey = CInt(dbkey.get_dbkey(Tablename))
+        mydbkey = dbkey.get_dbkey(Tablename)
         conn.CloseConnection(True)
         dbkey.Dispose()
         Dim row As DataRow = Tabledata.Tables(0).NewRow
