@@ -295,7 +295,6 @@ Public Class Tabellenspalte
     ''' Rebuilds the first split's display columns in the stored order for this table.
     ''' </summary>
     Function ColumnOrder(ByVal Tablename As String, ByRef Data As C1TrueDBGrid) As Object
-        Dim Data1 As DataTable = Spaltendaten
         Dim Col As DataRow()
         Dim Columns As New Collection
         Dim Cls As C1DisplayColumn
@@ -303,7 +302,7 @@ Public Class Tabellenspalte
 
         ' Quotes in the table name are doubled so the filter expression stays valid. Rows are
         ' sorted by Reihenfolge descending, ties broken by Eintragnr.
-        Col = Data1.Select("Tabelle='" & Replace(Tablename, "'", "''") & "'", "Reihenfolge desc, Eintragnr")
+        Col = spaltendaten.Select("Tabelle='" & Replace(Tablename, "'", "''") & "'", "Reihenfolge desc, Eintragnr")
         ' The display columns are held here first, because the split is emptied next and they are
         ' re-inserted from this list.
         For Each Cls In Data.Splits(0).DisplayColumns
